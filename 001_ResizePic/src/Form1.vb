@@ -409,27 +409,27 @@ CallCancel:
     ''' AddStr goes before the extension and the extension becomes .jpg, so C:\p\a.png with "_s" and
     ''' "sub" gives C:\p\sub\a_s.jpg. With FolderName set the folder is also created, even when the
     ''' call is only for the existence check. A name with no dot gets AddStr and no extension, which
-    ''' SaveImage then adds.
+    ''' SaveImage then adds. Paths split and join on the platform's separator, "/" under Mono.
     ''' </summary>
     Public Function GetResizeFileName(ByVal fname As String, ByVal AddStr As String, ByVal FolderName As String) As String
         If FolderName <> "" Then
-            Dim slashpos As Integer = fname.LastIndexOf("\")
+            Dim slashpos As Integer = fname.LastIndexOf(IO.Path.DirectorySeparatorChar)
             Dim ppos As Integer = fname.LastIndexOf(".")
             If slashpos < 0 Then
                 If ppos < 0 Then
-                    GetResizeFileName = FolderName & "\" & fname & AddStr
+                    GetResizeFileName = FolderName & IO.Path.DirectorySeparatorChar & fname & AddStr
                     System.IO.Directory.CreateDirectory(FolderName)
                 Else
-                    GetResizeFileName = FolderName & "\" & fname.Substring(0, ppos) & AddStr & ".jpg"
+                    GetResizeFileName = FolderName & IO.Path.DirectorySeparatorChar & fname.Substring(0, ppos) & AddStr & ".jpg"
                     System.IO.Directory.CreateDirectory(FolderName)
                 End If
             Else
                 If ppos < 0 Then
-                    GetResizeFileName = fname.Substring(0, slashpos) & "\" & FolderName & "\" & fname.Substring(slashpos + 1) & AddStr
+                    GetResizeFileName = fname.Substring(0, slashpos) & IO.Path.DirectorySeparatorChar & FolderName & IO.Path.DirectorySeparatorChar & fname.Substring(slashpos + 1) & AddStr
                 Else
-                    GetResizeFileName = fname.Substring(0, slashpos) & "\" & FolderName & "\" & fname.Substring(slashpos + 1, ppos - slashpos - 1) & AddStr & ".jpg"
+                    GetResizeFileName = fname.Substring(0, slashpos) & IO.Path.DirectorySeparatorChar & FolderName & IO.Path.DirectorySeparatorChar & fname.Substring(slashpos + 1, ppos - slashpos - 1) & AddStr & ".jpg"
                 End If
-                System.IO.Directory.CreateDirectory(fname.Substring(0, slashpos) & "\" & FolderName)
+                System.IO.Directory.CreateDirectory(fname.Substring(0, slashpos) & IO.Path.DirectorySeparatorChar & FolderName)
             End If
         Else
             Dim ppos As Integer = fname.LastIndexOf(".")
