@@ -17,7 +17,7 @@ public static class SolvoliaService
     public const string TEMPLATE_API = "TemplateDefinition";
     public const string TEMPLATE_CONTENT_API = "DownloadTemplateDefinitionContent";
 
-    public const string TRANSLATE_DEEPL_API = "https://api.deepl.com/v1/translate";
+    public static string TRANSLATE_DEEPL_API = "https://api.deepl.com/v1/translate";
 
     public const string TRANSLATE_REQUEST_API = "TranslationRequest";
 

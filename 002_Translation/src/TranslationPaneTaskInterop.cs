@@ -702,7 +702,7 @@ namespace Translation
 
             var content = Uri.EscapeDataString(translateModel.Content);
             var url =
-                $"https://api.deepl.com/v1/translate?text={content}&target_lang={translateModel.TargetLanguage}&preserve_formatting=1&auth_key={TRANSLATE_KEY}";
+                $"{SolvoliaService.TRANSLATE_DEEPL_API}?text={content}&target_lang={translateModel.TargetLanguage}&preserve_formatting=1&auth_key={TRANSLATE_KEY}";
 
             if (translateModel.SourceLanguage != null)
             {
