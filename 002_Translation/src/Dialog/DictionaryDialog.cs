@@ -69,7 +69,7 @@ public class DictionaryDialog : Form
         TranslationDictBase entry = new TranslationDictBase
         {
             Id = _existing?.Id ?? Guid.Empty,
-            Text = _text,
+            Text = _existing?.Text ?? _text,
             OriginalLanguage = _languages[_original.SelectedIndex].LanguageLabel,
             Translations = _translations
                 .Where(box => box.Enabled && !string.IsNullOrWhiteSpace(box.Text))
