@@ -65,10 +65,10 @@ Public Module Helpers
         Return form.Controls.Find(name, True)(0)
     End Function
 
-    ''' <summary>Waits until a form of this type (not in skip) is open.</summary>
-    Public Function WaitForm(Of T As Form)(Optional skip As Form = Nothing) As T
+    ''' <summary>Waits until a form of this type is open.</summary>
+    Public Function WaitForm(Of T As Form)() As T
         For i = 1 To 200
-            Dim f = Forms().OfType(Of T)().FirstOrDefault(Function(x) x IsNot skip AndAlso x.Visible)
+            Dim f = Forms().OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
             If f IsNot Nothing Then Return f
             Thread.Sleep(50)
         Next
