@@ -385,6 +385,7 @@ SkipWrite:
             img1.Dispose()
 
 errexit2:
+            On Error GoTo -1
 
         Next FileCntj
         ' "&&" shows one ampersand, since a single & marks a mnemonic in label text.

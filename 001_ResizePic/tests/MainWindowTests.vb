@@ -48,10 +48,14 @@ Public Class MainWindowTests
         WriteIni("ResizePic.ini", "[JPG]", "Size=200", "Frame=10", "FrameBlack=1", "AddStr=_web", "UseFolder=1", "FolderName=out",
                  "[Logo]", "Use=1", "Str=LOGO", "FontColor=#0000FF", "FontSize=20", "Transparent=255", "Location=1")
         Dim src = MakeImage(dir, "a.png", 400, 300)
-        File.WriteAllText(Path.Combine(dir, "b.txt"), "not an image")
+        Dim texts = {"b.txt", "c.txt"}.Select(Function(n) Path.Combine(dir, n)).ToArray()
+        For Each t In texts
+            File.WriteAllText(t, "not an image")
+        Next
         Using f As New DropForm()
             f.Show()
-            f.Drop(src, Path.Combine(dir, "b.txt"))
+            f.Drop(texts(0), texts(1), src)
+            Assert.Equal("処理画像をDrag&&Drop", Find(f, "Label1").Text)
         End Using
         Dim result = Path.Combine(dir, "out", "a_web.jpg")
         Assert.Equal({result}, Directory.GetFiles(Path.Combine(dir, "out")))
