@@ -124,6 +124,7 @@ public class TranslateTests
     {
         Addin();
         Assert.Null(Token(NewUser(), password: ""));
+        Assert.Null(Token("", password: ""));
         System.Threading.Tasks.Task<string> token = System.Threading.Tasks.Task.Run(() => LoginService.Instance.AccessToken);
         LoginDialog dialog = Dialog<LoginDialog>();
         On(dialog, () => ((Button)dialog.CancelButton).PerformClick());
