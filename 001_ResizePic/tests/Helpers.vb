@@ -75,11 +75,16 @@ Public Module Helpers
         Throw New TimeoutException(GetType(T).Name)
     End Function
 
+    ''' <summary>The message box on screen, if any.</summary>
+    Private Function OpenBox() As Form
+        Return Forms().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible)
+    End Function
+
     ''' <summary>Waits for the next message box and presses the button with this text.</summary>
     Public Sub Press(button As String)
         Dim box As Form = Nothing
         For i = 1 To 200
-            box = Forms().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible)
+            box = OpenBox()
             If box IsNot Nothing Then Exit For
             Thread.Sleep(50)
         Next
@@ -103,7 +108,7 @@ Public Module Helpers
                                  Press(b)
                              Next
                              While Not done
-                                 Dim box = Forms().FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible)
+                                 Dim box = OpenBox()
                                  If box IsNot Nothing Then
                                      extra += 1
                                      Press(box.Controls.OfType(Of Button)().Last().Text)

@@ -26,7 +26,6 @@ public static class Host
         free.Stop();
         Server.Program server = new Server.Program(port, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "glossary.txt"));
         new Thread(server.Run) { IsBackground = true }.Start();
-        Thread.Sleep(500);
         return $"http://127.0.0.1:{port}";
     }
 

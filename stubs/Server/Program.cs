@@ -23,6 +23,7 @@ public class Program
     private const long TotalAllowedChars = 500000;
 
     private readonly string _root;
+    private readonly HttpListener _listener = new HttpListener();
     private readonly List<Dictionary<string, string>> _glossary;
     private readonly Dictionary<string, string> _accessTokens = new Dictionary<string, string>();
     private readonly Dictionary<string, string> _refreshTokens = new Dictionary<string, string>();
@@ -38,6 +39,8 @@ public class Program
             .Select(line => line.Split(';').Select(pair => pair.Split('='))
                 .ToDictionary(pair => pair[0].Trim().ToUpperInvariant(), pair => pair[1].Trim()))
             .ToList();
+        _listener.Prefixes.Add(_root + "/");
+        _listener.Start();
     }
 
     public static void Main(string[] args)
@@ -48,13 +51,10 @@ public class Program
 
     public void Run()
     {
-        HttpListener listener = new HttpListener();
-        listener.Prefixes.Add(_root + "/");
-        listener.Start();
         Console.WriteLine($"Listening on {_root}/");
         while (true)
         {
-            HttpListenerContext context = listener.GetContext();
+            HttpListenerContext context = _listener.GetContext();
             try
             {
                 lock (this)
