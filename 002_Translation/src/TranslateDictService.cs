@@ -100,7 +100,7 @@ namespace Translation
                     return;
                 }
 
-                TranslationDict existingDict = EnterpriseDictionary.SingleOrDefault(di => selected.Equals(di.Text, StringComparison.InvariantCultureIgnoreCase));
+                TranslationDict existingDict = EnterpriseDictionary?.SingleOrDefault(di => selected.Equals(di.Text, StringComparison.InvariantCultureIgnoreCase));
                 if (existingDict != null)
                 {
                     DialogResult confirmationDialogResult = MessageBox.Show($"Are you sure that you want to delete '{selected}' from dictionary?", "Delete confirmation", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
@@ -112,6 +112,7 @@ namespace Translation
 
                     if (Delete(existingDict))
                     {
+                        EnterpriseDictionary.Remove(existingDict);
                         System.Windows.Forms.MessageBox.Show("Deleted");
                         return;
                     }

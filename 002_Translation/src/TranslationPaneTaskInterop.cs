@@ -31,6 +31,9 @@ namespace Translation
 
         private static readonly object thisLock = new object();
 
+        // the translation API gets no bearer token of the add-in's own service
+        private static readonly HttpClient translateClient = new HttpClient();
+
         private static TranslateDefinition[] _translateDefinitions =
         {
             new TranslateDefinition
@@ -324,6 +327,11 @@ namespace Translation
                 client.SetBearerToken(LoginService.Instance.AccessToken);
                 foreach (Microsoft.Office.Interop.PowerPoint.Slide slide in slides)
                 {
+                    if (token.IsCancellationRequested)
+                    {
+                        break;
+                    }
+
                     succesfullTranslation = TranslateSlide(slide, client) || succesfullTranslation;
                 }
             }
@@ -436,7 +444,7 @@ namespace Translation
                     if (index >= 0)
                     {
                         var marker = $"@{count}";
-                        var translatedText = originalText.Translations.FirstOrDefault(t => t.Language.Equals(SelectedTranslateTo.LanguageLabel, StringComparison.InvariantCulture)).Text;
+                        var translatedText = originalText.Translations.FirstOrDefault(t => t.Language.Equals(SelectedTranslateTo.LanguageLabel, StringComparison.InvariantCulture))?.Text ?? originalText.Text;
                         while (index >= 0)
                         {
                             words[index] = marker;
@@ -711,7 +719,7 @@ namespace Translation
 
             try
             {
-                var response = await client.GetAsync(url);
+                var response = await translateClient.GetAsync(url);
                 response.EnsureSuccessStatusCode();
                 var resp = await response.Content.ReadAsStringAsync();
                 var respContent = resp as string;

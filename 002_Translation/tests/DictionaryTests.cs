@@ -57,10 +57,15 @@ public class DictionaryTests
         Shape shape = new Shape("alpha gamma");
         Application app = App(Slide(shape));
         Translation addin = Addin();
+        Select(app, shape, "alpha");
+        addin.GetTranslateDictService().Delete(app);
+        LoginDialog login = Dialog<LoginDialog>();
+        On(login, () => ((Button)login.CancelButton).PerformClick());
+        Press("OK");
+
         Token(NewUser());
         new TranslateDictService().Save(new TranslationDictBase { Text = "Alpha", OriginalLanguage = "English" });
 
-        Select(app, shape, "alpha");
         addin.GetTranslateDictService().Delete(app);
         Press("No");
         Assert.NotNull(Entry("Alpha"));

@@ -16,6 +16,8 @@ namespace Translation.Tests;
 /// <summary>Plays the host: the stand-in server on a free port, presentations, and a user at the dialogs.</summary>
 public static class Host
 {
+    public static Server.Program Service;
+
     public static readonly string Address = StartServer();
 
     private static string StartServer()
@@ -24,8 +26,8 @@ public static class Host
         free.Start();
         int port = ((IPEndPoint)free.LocalEndpoint).Port;
         free.Stop();
-        Server.Program server = new Server.Program(port, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "glossary.txt"));
-        new Thread(server.Run) { IsBackground = true }.Start();
+        Service = new Server.Program(port, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "glossary.txt"));
+        new Thread(Service.Run) { IsBackground = true }.Start();
         return $"http://127.0.0.1:{port}";
     }
 

@@ -65,7 +65,7 @@ public class TranslateTests
         Shape group = new Shape { Type = MsoShapeType.msoGroup };
         group.GroupItems.Add(new Shape("good morning"));
         Shape table = new Shape { Type = MsoShapeType.msoTable, Table = new Table() };
-        table.Table.Rows.Add(new Row { Cells = { new Cell { Shape = new Shape("price") } } });
+        table.Table.Rows.Add(new Row { Cells = { new Cell { Shape = new Shape("good price") } } });
         Shape art = new Shape { HasSmartArt = MsoTriState.msoTrue, SmartArt = new SmartArt() };
         art.SmartArt.AllNodes.Add(new SmartArtNode { TextFrame2 = new Microsoft.Office.Core.TextFrame2("team") });
         Slide slide = Slide(text, group, table, art);
@@ -82,20 +82,29 @@ public class TranslateTests
             OriginalLanguage = "English",
             Translations = [new TranslationDictTranslation { Language = "German", Text = "Gebäude" }]
         }));
+        // an entry with no German text stays as it is
+        Assert.True(new TranslateDictService().Save(new TranslationDictBase
+        {
+            Text = "price",
+            OriginalLanguage = "English",
+            Translations = [new TranslationDictTranslation { Language = "French", Text = "prix" }]
+        }));
         On(dialog, () => ((CheckBox)dialog.Controls["notes"]).Checked = true);
         Accept(dialog);
         WaitGone<TranslateProgressDialog>();
 
         Assert.Equal("Hallo Welt\rDas Gebäude ist gut", text.TextFrame.TextRange.Text);
-        Assert.Equal(["gut Morgen", "Preis", "Mannschaft", "das Notizen"],
+        Assert.Equal(["gut Morgen", "gut price", "Mannschaft", "das Notizen"],
             [group.GroupItems[0].TextFrame.TextRange.Text, table.Table.Rows[0].Cells[0].Shape.TextFrame.TextRange.Text,
              art.SmartArt.AllNodes[0].TextFrame2.TextRange.Text, slide.NotesPage.Shapes[0].TextFrame.TextRange.Text]);
         Assert.Equal(MsoTriState.msoTrue, text.TextFrame2.TextRange.Font.Bold);
         Assert.Equal("https://example.test/", click.Hyperlink.Address);
         Assert.Equal(PpActionType.ppActionHyperlink, click.Action);
         Assert.Equal(MsoAutoSize.msoAutoSizeTextToFitShape, text.TextFrame2.AutoSize);
-        // hello world, the @0 is good, good morning, price, team, the notes
-        Assert.Equal(11 + 14 + 12 + 5 + 4 + 9, UsedChars());
+        // hello world, the @0 is good, good morning, good @0, team, the notes
+        Assert.Equal(11 + 14 + 12 + 7 + 4 + 9, UsedChars());
+        // the translation API is not sent the bearer token of the add-in's own service
+        Assert.All(Service.TranslateAuthorizations, Assert.Null);
     }
 
     [Fact]

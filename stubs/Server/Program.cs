@@ -30,6 +30,9 @@ public class Program
     private readonly Dictionary<string, long> _usedChars = new Dictionary<string, long>();
     private readonly List<JObject> _dictionary = new List<JObject>();
 
+    /// <summary>The Authorization header of each translation API call, null where there was none.</summary>
+    public readonly List<string> TranslateAuthorizations = new List<string>();
+
     public Program(int port, string glossaryPath)
     {
         _root = $"http://127.0.0.1:{port}";
@@ -97,6 +100,7 @@ public class Program
 
         if (path == "/translate")
         {
+            TranslateAuthorizations.Add(request.Headers["Authorization"]);
             Translate(context, request.QueryString);
             return;
         }
