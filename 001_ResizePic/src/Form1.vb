@@ -321,6 +321,8 @@ Public Class Form1
                             Width1 - strSize.Width - Frame - 4, _
                             height1 - strSize.Height - Frame - 4)
                 End Select
+                drawBrush.Dispose()
+                drawFormat.Dispose()
             End If
 
             ' A property that SetPropertyItem rejects is skipped and the copy goes on; the jump to
@@ -357,7 +359,8 @@ SkipWriteMeta:
             On Error GoTo errexit2
             '上書き確認
             If yespoint = False Then
-                If System.IO.File.Exists(GetResizeFileName(filedata(FileCntj), AddStr, FolderName)) = True Then
+                ' SaveImage gives the name the .jpg extension, so the check looks for that name.
+                If System.IO.File.Exists(System.IO.Path.ChangeExtension(GetResizeFileName(filedata(FileCntj), AddStr, FolderName), ".jpg")) = True Then
                     ' AbortRetryIgnore (2) Or OkCancel (1) gives 3, the YesNoCancel style, so the
                     ' dialog shows Yes, No and Cancel and the result is checked against those
                     ' three.
@@ -367,6 +370,10 @@ SkipWriteMeta:
                     If res = MsgBoxResult.Yes Then
                         yespoint = True
                     ElseIf res = MsgBoxResult.Cancel Then
+                        drawFont.Dispose()
+                        g.Dispose()
+                        bm.Dispose()
+                        img1.Dispose()
                         GoTo CallCancel
                     ElseIf res = MsgBoxResult.No Then
                         GoTo SkipWrite
@@ -409,8 +416,9 @@ CallCancel:
     ''' <summary>
     ''' AddStr goes before the extension and the extension becomes .jpg, so C:\p\a.png with "_s" and
     ''' "sub" gives C:\p\sub\a_s.jpg. With FolderName set the folder is also created, even when the
-    ''' call is only for the existence check. A name with no dot gets AddStr and no extension, which
-    ''' SaveImage then adds. Paths split and join on the platform's separator, "/" under Mono.
+    ''' call is only for the existence check. A name with no dot after its last separator gets AddStr
+    ''' and no extension, which SaveImage then adds. Paths split and join on the platform's
+    ''' separator, "/" under Mono.
     ''' </summary>
     Public Function GetResizeFileName(ByVal fname As String, ByVal AddStr As String, ByVal FolderName As String) As String
         If FolderName <> "" Then
@@ -425,7 +433,7 @@ CallCancel:
                     System.IO.Directory.CreateDirectory(FolderName)
                 End If
             Else
-                If ppos < 0 Then
+                If ppos < slashpos Then
                     GetResizeFileName = fname.Substring(0, slashpos) & IO.Path.DirectorySeparatorChar & FolderName & IO.Path.DirectorySeparatorChar & fname.Substring(slashpos + 1) & AddStr
                 Else
                     GetResizeFileName = fname.Substring(0, slashpos) & IO.Path.DirectorySeparatorChar & FolderName & IO.Path.DirectorySeparatorChar & fname.Substring(slashpos + 1, ppos - slashpos - 1) & AddStr & ".jpg"
@@ -434,7 +442,7 @@ CallCancel:
             End If
         Else
             Dim ppos As Integer = fname.LastIndexOf(".")
-            If ppos < 0 Then
+            If ppos <= fname.LastIndexOf(IO.Path.DirectorySeparatorChar) Then
                 GetResizeFileName = fname & AddStr
             Else
                 GetResizeFileName = fname.Substring(0, ppos) & AddStr & ".jpg"

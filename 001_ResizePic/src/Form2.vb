@@ -486,7 +486,7 @@ Public Class Form2
         End If
     End Sub
 
-    Private Sub Label4_StyleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label4.StyleChanged
+    Private Sub Label4_StyleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label4.FontChanged, Label4.ForeColorChanged
         If g_changeFlg = False Then
             g_changeFlg = True
         End If

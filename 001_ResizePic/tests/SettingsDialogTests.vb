@@ -80,7 +80,7 @@ Public Class SettingsDialogTests
     End Sub
 
     <Fact>
-    Public Sub FontButtonSetsLogoFontAndColour()
+    Public Sub FontButtonSetsLogoFontAndColourAsAnEdit()
         Fresh()
         Dim picked As Color
         Using f = WithDialog(Sub(d)
@@ -99,10 +99,10 @@ Public Class SettingsDialogTests
                                                        fd.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
                                                    End Sub)
                                        End Sub)
-                                 Run(d, Sub()
-                                            picked = Find(d, "Label4").ForeColor
-                                            CType(Find(d, "Button1"), Button).PerformClick()
-                                        End Sub)
+                                 Run(d, Sub() picked = Find(d, "Label4").ForeColor)
+                                 ' switching slots asks to save the new font and colour
+                                 Switch(d, 1, "Yes")
+                                 Run(d, Sub() CType(Find(d, "Button2"), Button).PerformClick())
                              End Sub)
         End Using
         Assert.Equal({"20", ColorTranslator.ToHtml(picked)}, {ReadIni("ResizePic.ini", "Logo", "FontSize"), ReadIni("ResizePic.ini", "Logo", "FontColor")})
