@@ -95,9 +95,9 @@ Public Class Form1
 
         fntcolor = ColorTranslator.FromHtml(GetINIValue("Logo", "FontColor", "#FFFFFF", GetAppPath() & iniName))
 
-        Dim SkipDateSerial As String = GetINIValue("Exif", "Copy", "1", GetAppPath() & iniName)
+        Dim Copy As String = GetINIValue("Exif", "Copy", "1", GetAppPath() & iniName)
         Dim ExifCopy As Boolean
-        If SkipDateSerial = "1" Then
+        If Copy = "1" Then
             ExifCopy = True
         Else
             ExifCopy = False
@@ -281,7 +281,7 @@ Public Class Form1
             End If
 
             'ハイクオリティリサイズ
-            g.InterpolationMode = CType(InterpolationMode.HighQualityBicubic, Drawing2D.InterpolationMode)
+            g.InterpolationMode = InterpolationMode.HighQualityBicubic
             g.DrawImage(img1, _
                         Frame, Frame, _
                         Width1 - (Frame * 2), height1 - (Frame * 2))
@@ -361,10 +361,7 @@ SkipWriteMeta:
             If yespoint = False Then
                 ' SaveImage gives the name the .jpg extension, so the check looks for that name.
                 If System.IO.File.Exists(System.IO.Path.ChangeExtension(GetResizeFileName(filedata(FileCntj), AddStr, FolderName), ".jpg")) = True Then
-                    ' AbortRetryIgnore (2) Or OkCancel (1) gives 3, the YesNoCancel style, so the
-                    ' dialog shows Yes, No and Cancel and the result is checked against those
-                    ' three.
-                    Dim res As MsgBoxResult = MsgBox("同名のファイルが既に存在します。上書きしますか？", MsgBoxStyle.Question Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel)
+                    Dim res As MsgBoxResult = MsgBox("同名のファイルが既に存在します。上書きしますか？", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel)
                     ' Yes stops the check for the rest of this drop, No skips only this file, and
                     ' Cancel ends the whole batch.
                     If res = MsgBoxResult.Yes Then
@@ -501,12 +498,12 @@ CallCancel:
     ''' <summary>
     ''' Returns Nothing when no installed encoder has this MIME type.
     ''' </summary>
-    Private Function GetEncoderInfo(ByVal mineType As String) As ImageCodecInfo
+    Private Function GetEncoderInfo(ByVal mimeType As String) As ImageCodecInfo
         Dim j As Integer
         Dim encoders As ImageCodecInfo()
         encoders = ImageCodecInfo.GetImageEncoders()
         For j = 0 To encoders.Length - 1
-            If encoders(j).MimeType = mineType Then
+            If encoders(j).MimeType = mimeType Then
                 Return encoders(j)
             End If
         Next j
@@ -516,7 +513,7 @@ CallCancel:
         ' Values longer than 255 characters come back cut off, and a missing key or file gives
         ' Def. The ANSI API is used, so strings pass through the system code page.
         Dim Value As New StringBuilder(256)
-        Dim Length As UInt32 = GetPrivateProfileString(Section, KEY, Def, Value, Convert.ToUInt32(Value.Capacity), ININame)
+        GetPrivateProfileString(Section, KEY, Def, Value, Convert.ToUInt32(Value.Capacity), ININame)
         GetINIValue = Value.ToString
     End Function
 

@@ -78,7 +78,6 @@ Public Class Form2
 
         'アクティブな設定を記憶
         Dim setNo As String
-        Dim iniName As String
         setNo = GetINIValue("Setting", "Use", "1", GetAppPath() & "ResizePic.ini")
 
         ' "Use" is stored 1-based. Any value other than "1" to "4", including a missing or
@@ -87,27 +86,22 @@ Public Class Form2
             Case "1"
                 g_reentFlg = True
                 ComboBox1.SelectedIndex = 0
-                iniName = "ResizePic.ini"
                 g_reentFlg = False
             Case "2"
                 g_reentFlg = True
                 ComboBox1.SelectedIndex = 1
-                iniName = "ResizePc1.ini"
                 g_reentFlg = False
             Case "3"
                 g_reentFlg = True
                 ComboBox1.SelectedIndex = 2
-                iniName = "ResizePc2.ini"
                 g_reentFlg = False
             Case "4"
                 g_reentFlg = True
                 ComboBox1.SelectedIndex = 3
-                iniName = "ResizePc3.ini"
                 g_reentFlg = False
             Case Else
                 g_reentFlg = True
                 ComboBox1.SelectedIndex = 4
-                iniName = "ResizePc4.ini"
                 g_reentFlg = False
         End Select
 
@@ -254,8 +248,6 @@ Public Class Form2
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim setNo As String
-        Dim iniName As String
         ' SaveIni replaces the selected combo item, so any selection event that this raises is
         ' ignored rather than treated as a slot switch.
         g_reentFlg = True
@@ -265,23 +257,18 @@ Public Class Form2
         Select Case ComboBox1.SelectedIndex
             Case 0
                 SetINIValue("Setting", "Use", "1", GetAppPath() & "ResizePic.ini")
-                iniName = "ResizePic.ini"
                 SaveIni(0)
             Case 1
                 SetINIValue("Setting", "Use", "2", GetAppPath() & "ResizePic.ini")
-                iniName = "ResizePc1.ini"
                 SaveIni(1)
             Case 2
                 SetINIValue("Setting", "Use", "3", GetAppPath() & "ResizePic.ini")
-                iniName = "ResizePc1.ini"
                 SaveIni(2)
             Case 3
                 SetINIValue("Setting", "Use", "4", GetAppPath() & "ResizePic.ini")
-                iniName = "ResizePc1.ini"
                 SaveIni(3)
             Case Else
                 SetINIValue("Setting", "Use", "5", GetAppPath() & "ResizePic.ini")
-                iniName = "ResizePc2.ini"
                 SaveIni(4)
         End Select
         g_reentFlg = False
@@ -418,13 +405,12 @@ Public Class Form2
         'Def:KEYが読み込めなかった時のデフォルト値String
         'ININAME:INIファイルフルパス名String
         '--------
-        Dim size As UInteger
         Dim sb As New System.Text.StringBuilder(256)
 
         ' The buffer is 256 characters, so at most 255 come back and longer values are cut. A
         ' missing file, section or key yields Def. The ANSI call passes text through the system
         ' code page, and the returned length is not used.
-        size = GetPrivateProfileString(Section, KEY, Def, sb, Convert.ToUInt32(sb.Capacity), ININame)
+        GetPrivateProfileString(Section, KEY, Def, sb, Convert.ToUInt32(sb.Capacity), ININame)
         GetINIValue = sb.ToString
     End Function
 
@@ -486,7 +472,7 @@ Public Class Form2
         End If
     End Sub
 
-    Private Sub Label4_StyleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label4.FontChanged, Label4.ForeColorChanged
+    Private Sub Label4_FontChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label4.FontChanged, Label4.ForeColorChanged
         If g_changeFlg = False Then
             g_changeFlg = True
         End If
@@ -575,9 +561,8 @@ Public Class Form2
         End If
         If g_changeFlg = True Then
             Dim msgResult As MsgBoxResult
-            ' OkOnly is zero, so the box shows Yes, No and Cancel. On No the edits are dropped
-            ' when LoadIni reloads below.
-            msgResult = MsgBox("変更された設定を保存しますか？", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question + MsgBoxStyle.OkOnly)
+            ' On No the edits are dropped when LoadIni reloads below.
+            msgResult = MsgBox("変更された設定を保存しますか？", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
             If msgResult = MsgBoxResult.Yes Then
                 g_reentFlg = True
                 ' SaveIni is given g_comboIndex, not SelectedIndex, because the selection has
