@@ -74,7 +74,6 @@ public static class SolvoliaService
     {
         T result = default;
 
-        string apiPart = apiPathPart;
         if (client != null)
         {
             try
@@ -82,7 +81,7 @@ public static class SolvoliaService
                 StringContent jsonData = new StringContent(JsonConvert.SerializeObject(data), Encoding.UTF8, "application/json");
 
                 // Update
-                HttpResponseMessage response = client.PostAsync(BASE_URL + apiPart, jsonData).ConfigureAwait(false).GetAwaiter().GetResult();
+                HttpResponseMessage response = client.PostAsync(BASE_URL + apiPathPart, jsonData).ConfigureAwait(false).GetAwaiter().GetResult();
                 _ = response.EnsureSuccessStatusCode();
 
                 // Parse and return response
@@ -100,7 +99,6 @@ public static class SolvoliaService
     {
         T result = default;
 
-        string apiPart = apiPathPart;
         if (client != null)
         {
             try
@@ -108,7 +106,7 @@ public static class SolvoliaService
                 StringContent jsonData = new StringContent(JsonConvert.SerializeObject(data), Encoding.UTF8, "application/json");
 
                 // Update
-                HttpResponseMessage response = client.PutAsync(BASE_URL + apiPart, jsonData).GetAwaiter().GetResult();
+                HttpResponseMessage response = client.PutAsync(BASE_URL + apiPathPart, jsonData).GetAwaiter().GetResult();
 
                 _ = response.EnsureSuccessStatusCode();
 

@@ -397,7 +397,7 @@ namespace Translation
 
                                     if (response.translations[0].detected_source_language == SelectedTranslateTo.Language) return;
 
-                                    var translation = response.GetTranslations() as string;
+                                    var translation = response.GetTranslations();
                                     translation = ReplaceDictWordAfterTranslation(translation, dictWords);
                                     if (isUppercase)
                                     {
@@ -591,7 +591,7 @@ namespace Translation
 
                                 if (response.translations[0].detected_source_language == SelectedTranslateTo.Language) return;
 
-                                var translation = response.GetTranslations() as string;
+                                var translation = response.GetTranslations();
                                 translation = ReplaceDictWordAfterTranslation(translation, dictWords);
                                 if (isUppercase)
                                 {
@@ -668,7 +668,7 @@ namespace Translation
 
                                 if (response.translations[0].detected_source_language == SelectedTranslateTo.Language) return;
 
-                                var translation = response.GetTranslations() as string;
+                                var translation = response.GetTranslations();
                                 if (isUppercase)
                                 {
                                     translation = translation.ToUpperInvariant();
@@ -722,8 +722,7 @@ namespace Translation
                 var response = await translateClient.GetAsync(url);
                 response.EnsureSuccessStatusCode();
                 var resp = await response.Content.ReadAsStringAsync();
-                var respContent = resp as string;
-                var deserializedResponse = await Task.Factory.StartNew(() => Newtonsoft.Json.JsonConvert.DeserializeObject<TranslateResponse>(respContent));
+                var deserializedResponse = await Task.Factory.StartNew(() => Newtonsoft.Json.JsonConvert.DeserializeObject<TranslateResponse>(resp));
                 SolvoliaService.PostToRemote<TranslateResponse>(client, "TranslationRequest", new TranslateRequestModel
                 {
                     PresentationName = translateModel.PresentationName,
@@ -732,9 +731,8 @@ namespace Translation
 
                 return deserializedResponse;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                var m = ex.Message;
                 return null;
             }
         }
