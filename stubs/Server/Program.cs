@@ -21,6 +21,7 @@ namespace Server;
 public class Program
 {
     private const long TotalAllowedChars = 500000;
+    private static readonly char[] Punctuation = { '.', ',', '!', '?', ':', ';' };
 
     private readonly string _root;
     private readonly HttpListener _listener = new HttpListener();
@@ -212,14 +213,14 @@ public class Program
                 return word;
             }
 
-            string end = word.Substring(word.TrimEnd('.', ',', '!', '?', ':', ';').Length);
+            string end = word.Substring(word.TrimEnd(Punctuation).Length);
             return (char.IsUpper(word[0]) ? char.ToUpperInvariant(result[0]) + result.Substring(1) : result) + end;
         }));
         Reply(context, 200, new { translations = new[] { new { detected_source_language = detected, text = translated } } });
     }
 
     private static bool Same(string word, string known) =>
-        string.Equals(word.TrimEnd('.', ',', '!', '?', ':', ';'), known, StringComparison.OrdinalIgnoreCase);
+        string.Equals(word.TrimEnd(Punctuation), known, StringComparison.OrdinalIgnoreCase);
 
     private static void Reply(HttpListenerContext context, int status, object body)
     {
