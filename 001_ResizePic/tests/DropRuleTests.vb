@@ -84,9 +84,9 @@ Public Class DropRuleTests
         WriteIni("ResizePic.ini", "[Setting]", "Use=9")
         Using f As New DropForm()
             f.Show()
-            Assert.Equal(4, CType(Find(f, "ComboBox1"), ComboBox).SelectedIndex)
+            Assert.Equal(4, Combo(f).SelectedIndex)
             f.Drop(src)
-            CType(Find(f, "ComboBox1"), ComboBox).SelectedIndex = 1
+            Combo(f).SelectedIndex = 1
             f.Drop(src)
         End Using
         Assert.Equal({New Size(100, 75), New Size(120, 90)}, {"u_4.jpg", "u_s.jpg"}.Select(Function(n) SizeOf(Path.Combine(dir, n))))

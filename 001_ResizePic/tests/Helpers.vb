@@ -65,6 +65,11 @@ Public Module Helpers
         Return form.Controls.Find(name, True)(0)
     End Function
 
+    ''' <summary>The profile combo box of Form1 or Form2.</summary>
+    Public Function Combo(form As Form) As ComboBox
+        Return CType(Find(form, "ComboBox1"), ComboBox)
+    End Function
+
     ''' <summary>Waits until a form of this type is open.</summary>
     Public Function WaitForm(Of T As Form)() As T
         For i = 1 To 200

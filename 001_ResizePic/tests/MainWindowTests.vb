@@ -1,9 +1,5 @@
 ''' <summary>The main window's jobs: start, profile choice, drops and closing.</summary>
 Public Class MainWindowTests
-    Private Shared Function Combo(f As Form) As ComboBox
-        Return CType(Find(f, "ComboBox1"), ComboBox)
-    End Function
-
     <Fact>
     Public Sub StartPlacesWindowAndListsProfiles()
         Fresh()

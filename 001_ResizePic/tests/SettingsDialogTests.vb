@@ -28,7 +28,7 @@ Public Class SettingsDialogTests
     End Sub
 
     Private Shared Sub Switch(d As Form2, index As Integer, button As String)
-        Modal(d, Sub() CType(Find(d, "ComboBox1"), ComboBox).SelectedIndex = index, Sub() Press(button))
+        Modal(d, Sub() Combo(d).SelectedIndex = index, Sub() Press(button))
     End Sub
 
     Private Shared Function Text(d As Form2, name As String) As String
@@ -46,7 +46,7 @@ Public Class SettingsDialogTests
         Using f = WithDialog(Sub(d)
                                  shown = Text(d, "TextBox8") & Text(d, "TextBox3")
                                  Run(d, Sub()
-                                            CType(Find(d, "ComboBox1"), ComboBox).SelectedIndex = 3
+                                            Combo(d).SelectedIndex = 3
                                             Find(d, "TextBox8").Text = "Mail"
                                             Find(d, "TextBox3").Text = "1024"
                                             CType(Find(d, "Button1"), Button).PerformClick()
@@ -54,7 +54,7 @@ Public Class SettingsDialogTests
                              End Sub)
             Assert.Equal("Web800", shown)
             Assert.Equal({"4", "Mail", "1024"}, {ReadIni("ResizePic.ini", "Setting", "Use"), ReadIni("ResizePc3.ini", "Name", "Name"), ReadIni("ResizePc3.ini", "JPG", "Size")})
-            Assert.Equal("Mail", CType(Find(f, "ComboBox1"), ComboBox).Items(3))
+            Assert.Equal("Mail", Combo(f).Items(3))
         End Using
     End Sub
 
@@ -70,7 +70,7 @@ Public Class SettingsDialogTests
                                  seen.Add(Text(d, "TextBox3"))
                                  Run(d, Sub() Find(d, "TextBox3").Text = "333")
                                  Switch(d, 0, "Cancel")
-                                 seen.Add(Text(d, "TextBox3") & CType(Find(d, "ComboBox1"), ComboBox).SelectedIndex)
+                                 seen.Add(Text(d, "TextBox3") & Combo(d).SelectedIndex)
                                  Run(d, Sub() CType(Find(d, "Button2"), Button).PerformClick())
                              End Sub)
         End Using

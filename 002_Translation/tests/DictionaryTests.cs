@@ -59,8 +59,7 @@ public class DictionaryTests
         Translation addin = Addin();
         Select(app, shape, "alpha");
         addin.GetTranslateDictService().Delete(app);
-        LoginDialog login = Dialog<LoginDialog>();
-        On(login, () => ((Button)login.CancelButton).PerformClick());
+        CancelSignIn();
         Press("OK");
 
         Token(NewUser());
@@ -77,13 +76,13 @@ public class DictionaryTests
 
         Select(app, shape, "gamma");
         addin.GetTranslateDictService().Delete(app);
-        Form box = Wait(() => Forms().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"));
+        Form box = Wait(OpenBox);
         Assert.Equal(["OK"], box.Controls.OfType<Button>().Select(b => b.Text));
         Press("OK");
 
         app.ActiveWindow.Selection = new Selection();
         addin.GetTranslateDictService().Delete(app);
-        Assert.Null(Wait(() => Forms().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"), 2));
+        Assert.Null(Wait(OpenBox, 2));
     }
 
     [Fact]

@@ -127,6 +127,12 @@ public static class Host
         Accept(dialog);
     }
 
+    public static void CancelSignIn()
+    {
+        LoginDialog dialog = Dialog<LoginDialog>();
+        On(dialog, () => ((Button)dialog.CancelButton).PerformClick());
+    }
+
     /// <summary>The token, signing in as user when the add-in asks.</summary>
     public static string Token(string user, string password = "secret")
     {
@@ -135,10 +141,13 @@ public static class Host
         return token.Result;
     }
 
+    /// <summary>The message box on screen, if any.</summary>
+    public static Form OpenBox() => Forms().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm");
+
     /// <summary>Presses a button of the next message box.</summary>
     public static void Press(string button)
     {
-        Form box = Wait(() => Forms().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")) ?? throw new TimeoutException("message box");
+        Form box = Wait(OpenBox) ?? throw new TimeoutException("message box");
         On(box, () => box.Controls.OfType<Button>().First(b => b.Text == button).PerformClick());
         Wait(() => Forms().Contains(box) ? null : "gone");
     }

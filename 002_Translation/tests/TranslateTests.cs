@@ -135,8 +135,7 @@ public class TranslateTests
         Assert.Null(Token(NewUser(), password: ""));
         Assert.Null(Token("", password: ""));
         System.Threading.Tasks.Task<string> token = System.Threading.Tasks.Task.Run(() => LoginService.Instance.AccessToken);
-        LoginDialog dialog = Dialog<LoginDialog>();
-        On(dialog, () => ((Button)dialog.CancelButton).PerformClick());
+        CancelSignIn();
         Assert.Null(token.Result);
     }
 }
